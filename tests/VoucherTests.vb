@@ -14,7 +14,7 @@ Imports Xunit
 Friend Class Till : Implements IDisposable
 
     Public ReadOnly Endpoint As String
-    Public ReadOnly Service As HttpListener
+    Private ReadOnly _Service As HttpListener
     Public ReadOnly Control As ucBCRSVouchers
     Private ReadOnly _Form As New Form()
 
@@ -23,7 +23,7 @@ Friend Class Till : Implements IDisposable
         probe.Start()
         Endpoint = $"http://127.0.0.1:{CType(probe.LocalEndpoint, IPEndPoint).Port}/bcrs/"
         probe.Stop()
-        Service = BCRSService.Service.Start(Endpoint, "till", "secret", "vouchers.txt")
+        _Service = BCRSService.Service.Start(Endpoint, "till", "secret", "vouchers.txt")
         Dim plugin As New PIVouchers()
         AddHandler plugin.SettingAction,
             Sub(sender, e) e.SettingValue = New XElement("clsPluginSettingsVouchers",
@@ -58,7 +58,7 @@ Friend Class Till : Implements IDisposable
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _Form.Dispose()
-        Service.Close()
+        _Service.Close()
     End Sub
 
 End Class

@@ -12,7 +12,7 @@ Imports Newtonsoft.Json.Linq
 Public Class Service
 
     Private ReadOnly _ClientName, _ClientPassword As String
-    Private ReadOnly _Values As New Dictionary(Of String, Decimal)
+    Private ReadOnly _Values As New Dictionary(Of String, Integer)
     Private ReadOnly _Redeemed As New HashSet(Of String)
 
     Public Shared Sub Main(args As String())
@@ -28,7 +28,7 @@ Public Class Service
         _ClientPassword = ClientPassword
         For Each line In File.ReadAllLines(DataFile).Where(Function(l) l.Trim <> "")
             Dim parts = line.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
-            _Values(parts(0)) = Decimal.Parse(parts(1))
+            _Values(parts(0)) = Integer.Parse(parts(1))
         Next
     End Sub
 
@@ -75,7 +75,7 @@ Public Class Service
         Else
             message = $"Unknown method {Method}"
         End If
-        Return JsonConvert.SerializeObject(New With {.Success = message Is Nothing, .Value = If(message Is Nothing, _Values(voucher), 0D), .ErrorMessage = message})
+        Return JsonConvert.SerializeObject(New With {.Success = message Is Nothing, .Value = If(message Is Nothing, _Values(voucher), 0), .ErrorMessage = message})
     End Function
 
 End Class
