@@ -140,7 +140,7 @@ Public Class ucBCRSVouchers : Implements INotifyPropertyChanged, ITenderedOption
 
 
     Public Function SlipPrinterTenderedText(PrinterCharactersPerLine As Integer) As String Implements ITenderedOptionControl.SlipPrinterTenderedText
-        Dim leftText As String = String.Format("{0} {1}", Me.Description.Trim, txtVoucherNumber.Text.Trim.ToUpperInvariant)
+        Dim leftText As String = String.Format("{0} {1}", Me.Description.Trim, String.Join(", ", lbRedeemedVouchers.Items.Cast(Of clsRedeemedVouchers)().Select(Function(f) f.VoucherNumber)).ToUpperInvariant)
         Dim rightText As String = Me.TenderedAmount.ToString(Me.FormatString)
         ' With 40 characters per line the width is 29: 29 left-aligned characters, a colon, then
         ' the amount right-aligned in 10. Longer left text is not cut and makes the line wider.
@@ -159,11 +159,11 @@ Public Class ucBCRSVouchers : Implements INotifyPropertyChanged, ITenderedOption
                 New XElement("PaymentSubType", "Pre-Paid"),
                 New XElement("PaymentSubTypeDetails",
                     New XElement("VoucherType", "Money"),
-                    New XElement("VoucherNumber", txtVoucherNumber.Text.Trim.ToUpper)
+                    lbRedeemedVouchers.Items.Cast(Of clsRedeemedVouchers)().Select(Function(f) New XElement("VoucherNumber", f.VoucherNumber.ToUpper))
                 ),
                 New XElement("PaymentValue", Me.TenderedAmount)
             ).ToString,
-            .PaymentDescription = String.Format("Pre-Paid: {0}", txtVoucherNumber.Text.Trim.ToUpper)
+            .PaymentDescription = String.Format("Pre-Paid: {0}", String.Join(", ", lbRedeemedVouchers.Items.Cast(Of clsRedeemedVouchers)().Select(Function(f) f.VoucherNumber.ToUpper)))
         })
         Return ltpb
     End Function

@@ -5,16 +5,16 @@ Imports Xunit
 
 Public Class SlipAndBreakdownTests
 
-    Private Shared Function ControlWith(VoucherBoxText As String, Amount As Decimal) As ucBCRSVouchers
+    Private Shared Function ControlWith(Voucher As String, Amount As Decimal) As ucBCRSVouchers
         Dim uc = CType(New PIVouchers().CreateControl(), ucBCRSVouchers)
-        uc.Controls.Find("txtVoucherNumber", True)(0).Text = VoucherBoxText
+        CType(uc.Controls.Find("lbRedeemedVouchers", True)(0), ListBox).Items.Add(New clsRedeemedVouchers With {.VoucherNumber = Voucher, .Value = Amount})
         uc.TenderedAmount = Amount
         Return uc
     End Function
 
     <Fact>
     Public Sub SlipLineAlignsDescriptionAndAmountByDecimalPlaces()
-        Using uc = ControlWith(" abc123 ", 1234.5D)
+        Using uc = ControlWith("abc123", 1234.5D)
             Assert.Equal("Voucher: BCRS ABC123         :  1,234.50", uc.SlipPrinterTenderedText(40))
             uc.DecimalPlaces = 0
             Assert.Equal("Voucher: BCRS ABC123    :     1,235", uc.SlipPrinterTenderedText(35))

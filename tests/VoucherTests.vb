@@ -79,6 +79,8 @@ Public Class VoucherTests
             Assert.Equal(2, changes)
             Assert.Equal("OK", till.Find("lblMessage").Text)
             Assert.False(till.RedeemAtService(V250))
+            Dim payment = XElement.Parse(Assert.Single(till.Control.GetTenderedPaymentBreakdownList()).PaymentExtraData)
+            Assert.Equal({V250, V500}, payment.Element("PaymentSubTypeDetails").Elements("VoucherNumber").Select(Function(v) v.Value))
         End Using
     End Sub
 
