@@ -24,13 +24,13 @@ Public Class ucBCRSVouchers : Implements INotifyPropertyChanged, ITenderedOption
     ''' With DecimalPlaces 2 this gives "#,##0.00", so 1234.5 prints as "1,234.50". With 0 or less
     ''' it gives "#,##0".
     ''' </summary>
-    Private ReadOnly Property FormatString As Object
+    Private ReadOnly Property FormatString As String
         Get
-            Dim sdp As Object
+            Dim sdp As String
             If Me.DecimalPlaces <= 0 Then
                 sdp = ""
             Else
-                sdp = New StringBuilder(".").Insert(1, "0", Me.DecimalPlaces)
+                sdp = New StringBuilder(".").Insert(1, "0", Me.DecimalPlaces).ToString
             End If
             Return String.Format("#,##0{0}", sdp)
         End Get
