@@ -177,7 +177,6 @@ Public Class ucBCRSVouchers : Implements INotifyPropertyChanged, ITenderedOption
     End Sub
 
     Private Sub SetReturnsDependentControls()
-        Dim oApp = J2.Project_Public.oApp
     End Sub
 
     Private Sub txtVoucherNumber_Validated(sender As Object, e As EventArgs) Handles txtVoucherNumber.Validated
