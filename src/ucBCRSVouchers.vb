@@ -16,8 +16,8 @@ Imports System.Text
 Public Class ucBCRSVouchers : Implements INotifyPropertyChanged, ITenderedOptionControl, iJ2BaseSnapshotData
 
 
-    Public Shadows Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
-    Public Event TenderedAmountChanged(sender As IBSPI.ITenderedOptionControl, Empty As EventArgs) Implements IBSPI.ITenderedOptionControl.TenderedAmountChanged
+    Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
+    Public Event TenderedAmountChanged(sender As ITenderedOptionControl, e As EventArgs) Implements ITenderedOptionControl.TenderedAmountChanged
 
 
     ''' <summary>

@@ -11,7 +11,7 @@ Namespace IBSPI
     End Interface
 
     Public Interface ITenderedOptionControl
-        Event TenderedAmountChanged(sender As ITenderedOptionControl, Empty As EventArgs)
+        Event TenderedAmountChanged(sender As ITenderedOptionControl, e As EventArgs)
         Property TenderedOption As ITenderedOption
         Property IsNew As Boolean
         ReadOnly Property HasValues As Boolean
