@@ -169,7 +169,7 @@ Public Class ucBCRSVouchers : Implements INotifyPropertyChanged, ITenderedOption
     End Function
 
 
-    Private Sub uc_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub ucBCRSVouchers_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim oApp = J2.Project_Public.oApp
         If oApp IsNot Nothing Then
             Me.txtVoucherNumber.Select()
