@@ -150,6 +150,7 @@ Public Class ucBCRSVouchers : Implements INotifyPropertyChanged, ITenderedOption
     End Function
     Public Function GetTenderedPaymentBreakdownList() As List(Of TenderedPaymentBreakdown) Implements ITenderedOptionControl.GetTenderedPaymentBreakdownList
         Dim ltpb As New List(Of TenderedPaymentBreakdown)
+        Dim voucherNumbers = lbRedeemedVouchers.Items.Cast(Of clsRedeemedVouchers)().Select(Function(f) f.VoucherNumber.ToUpper).ToArray
         ltpb.Add(New TenderedPaymentBreakdown With {
             .PaymentAmount = Me.TenderedAmount,
             .PaymentType = Me.PaymentType,
@@ -159,11 +160,11 @@ Public Class ucBCRSVouchers : Implements INotifyPropertyChanged, ITenderedOption
                 New XElement("PaymentSubType", "Pre-Paid"),
                 New XElement("PaymentSubTypeDetails",
                     New XElement("VoucherType", "Money"),
-                    lbRedeemedVouchers.Items.Cast(Of clsRedeemedVouchers)().Select(Function(f) New XElement("VoucherNumber", f.VoucherNumber.ToUpper))
+                    voucherNumbers.Select(Function(v) New XElement("VoucherNumber", v))
                 ),
                 New XElement("PaymentValue", Me.TenderedAmount)
             ).ToString,
-            .PaymentDescription = String.Format("Pre-Paid: {0}", String.Join(", ", lbRedeemedVouchers.Items.Cast(Of clsRedeemedVouchers)().Select(Function(f) f.VoucherNumber.ToUpper)))
+            .PaymentDescription = String.Format("Pre-Paid: {0}", String.Join(", ", voucherNumbers))
         })
         Return ltpb
     End Function
